@@ -183,12 +183,22 @@ Public Class ExtApp
 
         'Add a timer to delay the popULate task
         strt.Interval = 100
+        AddHandler strt.Elapsed, AddressOf SharedTimer_Elapsed
         SharedVars.SharedTimer = strt
 
         SharedCode.Logger("Finshed loading Masterkey")
         Return Result.Succeeded
 
     End Function
+
+    Private Sub SharedTimer_Elapsed(ByVal sender As Object, ByVal e As Timers.ElapsedEventArgs)
+        SharedVars.SharedTimer.Stop()
+        If SharedVars.sharedRefresh Then
+            SharedVars.sharedRefresh = False
+            SharedVars.handler.bttonClick = "getcurrentDocKN"
+            SharedVars.ExEvent.Raise()
+        End If
+    End Sub
 
     Public Function Application_DocumentSyncedWithCentral(ByVal sender As Object, ByVal args As DocumentSynchronizedWithCentralEventArgs)
         SharedVars.syncedWithCentral = True

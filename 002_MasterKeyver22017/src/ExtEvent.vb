@@ -110,6 +110,10 @@ Public Class ExtEvent
 
             End Try
 
+        ElseIf bttonClick = "PostCommand" Then
+            ' Opens the host's Keynoting Settings, whose Reload button reloads the keynote file.
+            AddHandler app.Idling, New EventHandler(Of Autodesk.Revit.UI.Events.IdlingEventArgs)(AddressOf revitidol)
+            app.PostCommand(RevitCommandId.LookupPostableCommandId(PostableCommand.KeynotingSettings))
         ElseIf bttonClick = "reconcileElements" Then
             ' No idling handler here. SharedBol is cleared only if reconcileElements returns
             ' without throwing.
