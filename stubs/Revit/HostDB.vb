@@ -76,7 +76,7 @@ Namespace Autodesk.Revit.ApplicationServices
             Me.VersionNumber = versionNumber
             VersionName = "Autodesk Revit " & versionNumber
             VersionBuild = versionNumber & "0101_0000(x64)"
-            Username = userName
+            Me.Username = userName
         End Sub
     End Class
 
