@@ -57,7 +57,7 @@ Public Module Helpers
     ''' <summary>
     ''' Runs act on the next form that shows (a dialog, or a message box), from a timer of this thread.
     ''' </summary>
-    Public Sub Answer(act As Action(Of Form))
+    Public Function Answer(act As Action(Of Form)) As Timer
         Dim t As New Timer With {.Interval = 50}
         Dim ticks = 0
         AddHandler t.Tick, Sub()
@@ -69,15 +69,19 @@ Public Module Helpers
                                End If
                            End Sub
         t.Start()
-    End Sub
+        Return t
+    End Function
 
-    ''' <summary>Closes the next form that shows and returns its caption.</summary>
+    ''' <summary>Closes the next form that shows; the function stops watching and gives its caption.</summary>
     Public Function Dismiss() As Func(Of String)
         Dim caption As String = Nothing
-        Answer(Sub(f)
-                   caption = f.Text
-                   f.Close()
-               End Sub)
-        Return Function() caption
+        Dim t = Answer(Sub(f)
+                           caption = f.Text
+                           f.Close()
+                       End Sub)
+        Return Function()
+                   t.Stop()
+                   Return caption
+               End Function
     End Function
 End Module

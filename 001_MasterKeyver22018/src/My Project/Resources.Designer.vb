@@ -1,0 +1,40 @@
+Namespace My.Resources
+
+    '''<summary>
+    '''  A strongly-typed resource class, for looking up localized strings, etc.
+    '''</summary>
+    <Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),
+     Global.System.Runtime.CompilerServices.CompilerGeneratedAttribute(),
+     Global.Microsoft.VisualBasic.HideModuleNameAttribute()>
+    Friend Module Resources
+
+        Private resourceMan As Global.System.Resources.ResourceManager
+
+        Friend ReadOnly Property ResourceManager() As Global.System.Resources.ResourceManager
+            Get
+                If Object.ReferenceEquals(resourceMan, Nothing) Then
+                    resourceMan = New Global.System.Resources.ResourceManager("MasterKeyver2_2018.Resources", GetType(Resources).Assembly)
+                End If
+                Return resourceMan
+            End Get
+        End Property
+
+        Friend ReadOnly Property cross() As System.Drawing.Bitmap
+            Get
+                Return CType(ResourceManager.GetObject("cross"), System.Drawing.Bitmap)
+            End Get
+        End Property
+
+        Friend ReadOnly Property dortedex_only_brandmark() As System.Drawing.Bitmap
+            Get
+                Return CType(ResourceManager.GetObject("dortedex_only_brandmark"), System.Drawing.Bitmap)
+            End Get
+        End Property
+
+        Friend ReadOnly Property tick() As System.Drawing.Bitmap
+            Get
+                Return CType(ResourceManager.GetObject("tick"), System.Drawing.Bitmap)
+            End Get
+        End Property
+    End Module
+End Namespace
