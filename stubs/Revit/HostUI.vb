@@ -26,7 +26,7 @@ End Namespace
 
 Namespace Autodesk.Revit.UI.Selection
     Public Enum ObjectType
-        Nothing_ = 0
+        [Nothing] = 0
         Element = 1
     End Enum
     Public Interface ISelectionFilter
