@@ -311,10 +311,6 @@ Namespace Autodesk.Revit.DB
         Public Function get_Parameter(e As Element, g As Guid) As Parameter
             Return e.Parameter(g)
         End Function
-        <Extension>
-        Public Function get_Parameter(e As Element, p As BuiltInParameter) As Parameter
-            Return e.Parameter(p)
-        End Function
     End Module
 
     Public Class ProjectInfo
@@ -344,7 +340,6 @@ Namespace Autodesk.Revit.DB
         Friend UIDoc As Object
         Public ReadOnly Property Application As ApplicationServices.Application
         Public ReadOnly Property PathName As String
-        Public ReadOnly Property Title As String
         Public Property IsWorkshared As Boolean ' host side settable
         Public ReadOnly Property ProjectInformation As ProjectInfo
         Friend ReadOnly Property KeynoteTable As KeynoteTable
@@ -353,7 +348,6 @@ Namespace Autodesk.Revit.DB
         Public Sub New(app As ApplicationServices.Application, pathName As String)
             Application = app
             Me.PathName = pathName
-            Title = Path.GetFileNameWithoutExtension(pathName)
             ProjectInformation = New ProjectInfo(Me)
             KeynoteTable = New KeynoteTable(Me)
             app.Documents.Add(Me)
@@ -397,9 +391,6 @@ Namespace Autodesk.Revit.DB
         Public Sub New(doc As Document, name As String)
             Me.doc = doc
         End Sub
-        Public Function GetStatus() As TransactionStatus
-            Return status
-        End Function
         Public Function Start() As TransactionStatus
             If doc.OpenTransaction IsNot Nothing Then Throw New InvalidOperationException("A transaction is already open in the document.")
             Undo.Clear()
@@ -454,9 +445,6 @@ Namespace Autodesk.Revit.DB
             items = items.Where(Function(e) filter.Passes(e)).ToList()
             Return Me
         End Function
-        Public Function ToElements() As IList(Of Element)
-            Return items.ToList()
-        End Function
         Public Function GetEnumerator() As IEnumerator(Of Element) Implements IEnumerable(Of Element).GetEnumerator
             Return items.GetEnumerator()
         End Function
@@ -480,9 +468,7 @@ Namespace Autodesk.Revit.DB
 
     ' ---- updaters ----
     Public Class AddInId
-        Public ReadOnly Property GetGUID As Guid
         Public Sub New(g As Guid)
-            GetGUID = g
         End Sub
     End Class
 
@@ -491,9 +477,6 @@ Namespace Autodesk.Revit.DB
         Public Sub New(addInId As AddInId, updaterGuid As Guid)
             Me.UpdaterGuid = updaterGuid
         End Sub
-        Public Function GetGUID() As Guid
-            Return UpdaterGuid
-        End Function
     End Class
 
     Public Enum ChangePriority
@@ -520,9 +503,6 @@ Namespace Autodesk.Revit.DB
         End Function
         Public Function GetModifiedElementIds() As ICollection(Of ElementId)
             Return modified
-        End Function
-        Public Function GetAddedElementIds() As ICollection(Of ElementId)
-            Return New List(Of ElementId)
         End Function
     End Class
 

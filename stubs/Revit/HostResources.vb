@@ -56,9 +56,6 @@ Namespace Autodesk.Revit.DB
         Public Function GetAbsolutePath() As ModelPath
             Return path
         End Function
-        Public Function GetPath() As ModelPath
-            Return path
-        End Function
     End Class
 
     Public Class ExternalResourceType
@@ -312,9 +309,6 @@ Namespace Autodesk.Revit.DB.ExternalService
         End Sub
         Public Function GetServer(serverId As Guid) As IExternalServer
             Return If(servers.ContainsKey(serverId), servers(serverId), Nothing)
-        End Function
-        Public Function GetRegisteredServerIds() As IList(Of Guid)
-            Return servers.Keys.ToList()
         End Function
     End Class
 

@@ -121,9 +121,6 @@ Namespace Autodesk.Revit.UI
             Pending.Add(Me)
             Return ExternalEventRequest.Accepted
         End Function
-        Public Function IsPending() As Boolean
-            Return Pending.Contains(Me)
-        End Function
     End Class
 
     Public Class DockablePaneId
