@@ -29,8 +29,6 @@ Public Class DropTests
 
     <Fact>
     Public Sub TagFamilyNode_LoadsTheFamilyFromTheAssemblyFolder()
-        Dim rfa = Path.Combine(Path.GetDirectoryName(GetType(IDropEvent).Assembly.Location), "Dortedex_KN_Tag.RFA")
-        File.WriteAllText(rfa, "family")
         Dim doc = OpenDoc()
         Dim shown = Dismiss()
         Call New IDropEvent With {.selNode = New Node("dortedex_kn_tag.rfa")}.Execute(SharedVars.formapp.ActiveUIDocument, Nothing)
