@@ -340,7 +340,7 @@ Public Class ExtApp
 
         Dim setButton As PushButton = ribbonPanel.AddItem(setButtonData)
         setButton.LargeImage = BmpImageSource("MasterKeyver2_2017.settings.png")
-        setButtonData.ToolTip = "Settings Dialoge"
+        setButton.ToolTip = "Settings Dialoge"
     End Sub
 
     Private Function BmpImageSource(ByVal embeddedPath As String) As System.Windows.Media.ImageSource

@@ -29,8 +29,8 @@ Public Class ExtEvent
     Public timer2 As System.Windows.Forms.Timer = Nothing
     Public timer_interval As Integer = 100
     ''' <summary>
-    ''' Idling handler that runs once after a task. It detaches itself, clears SharedBol and stops
-    ''' the window-title timer.
+    ''' Idling handler that runs once after a task. It detaches itself, clears SharedBol, stops the
+    ''' window-title timer and releases it.
     ''' </summary>
     Private Sub revitidol(ByVal sender As Object, ByVal e As Autodesk.Revit.UI.Events.IdlingEventArgs)
         Try
@@ -44,6 +44,7 @@ Public Class ExtEvent
                     timer2.Stop()
                     timer2.Dispose()
                     timer2.Enabled = False
+                    timer2 = Nothing
                 End If
             Catch ex As Exception
 
@@ -83,7 +84,7 @@ Public Class ExtEvent
             orpahnClausesFromLst(app.ActiveUIDocument.Document)
         ElseIf bttonClick = "changeResource" Then
             AddHandler app.Idling, New EventHandler(Of Autodesk.Revit.UI.Events.IdlingEventArgs)(AddressOf revitidol)
-            ' The timer is created once and reused, but each run adds another Tick handler to it.
+            ' A new timer for each run; revitidol releases it.
             If timer2 Is Nothing Then timer2 = New System.Windows.Forms.Timer
             timer2.Interval = timer_interval
             AddHandler timer2.Tick, AddressOf Timer2_Tick
@@ -96,7 +97,7 @@ Public Class ExtEvent
             Try
                 SharedCode.setSpecGUIDtoProject(PIArg1, PIArg2)
             Catch ex As Exception
-
+                errorReport(ex)
             End Try
         ElseIf bttonClick = "reloadResource" Then
             AddHandler app.Idling, New EventHandler(Of Autodesk.Revit.UI.Events.IdlingEventArgs)(AddressOf revitidol)
@@ -107,7 +108,7 @@ Public Class ExtEvent
             Try
                 reloadResource()
             Catch ex As Exception
-
+                errorReport(ex)
             End Try
 
         ElseIf bttonClick = "PostCommand" Then
@@ -224,8 +225,13 @@ Public Class ExtEvent
                             t.Start()
                             ' Empty parent and Nothing GUID, since no master entry exists to copy
                             ' from.
-                            writeElementGUIDData("", Nothing, element, "Removed")
-                            t.Commit()
+                            Try
+                                writeElementGUIDData("", Nothing, element, "Removed")
+                                t.Commit()
+                            Catch ex As Exception
+                                t.RollBack()
+                                errorReport(ex)
+                            End Try
                             revitElement.KeynoteNo = "Removed"
                         End If
                     Else
@@ -258,8 +264,13 @@ Public Class ExtEvent
                                     t.RollBack()
                                 End Try
                                 t.Start()
-                                writeElementGUIDData(xx.KeynoteParant, xx.KeynoteGUID, element, "Removed", xx.KeynoteText)
-                                t.Commit()
+                                Try
+                                    writeElementGUIDData(xx.KeynoteParant, xx.KeynoteGUID, element, "Removed", xx.KeynoteText)
+                                    t.Commit()
+                                Catch ex As Exception
+                                    t.RollBack()
+                                    errorReport(ex)
+                                End Try
                                 revitElement.KeynoteNo = "Removed"
                             ElseIf xx.KeynoteStatus = "DuplicateWS" Then
                                 Dim element As Element = cDoc.GetElement(revitElement.ElementID)
@@ -285,8 +296,13 @@ Public Class ExtEvent
                                     t.RollBack()
                                 End Try
                                 t.Start()
-                                writeElementGUIDData(xx.KeynoteParant, xx.KeynoteGUID, element, "Duplicate WS", xx.KeynoteText)
-                                t.Commit()
+                                Try
+                                    writeElementGUIDData(xx.KeynoteParant, xx.KeynoteGUID, element, "Duplicate WS", xx.KeynoteText)
+                                    t.Commit()
+                                Catch ex As Exception
+                                    t.RollBack()
+                                    errorReport(ex)
+                                End Try
                                 revitElement.KeynoteNo = "Duplicate WS"
                             ElseIf revitElement.KeynoteNo <> xx.KeynoteNo Then
                                 Dim element As Element = cDoc.GetElement(revitElement.ElementID)
@@ -312,8 +328,13 @@ Public Class ExtEvent
                                     t.RollBack()
                                 End Try
                                 t.Start()
-                                writeElementGUIDData(xx.KeynoteParant, xx.KeynoteGUID, element, xx.KeynoteNo, xx.KeynoteText)
-                                t.Commit()
+                                Try
+                                    writeElementGUIDData(xx.KeynoteParant, xx.KeynoteGUID, element, xx.KeynoteNo, xx.KeynoteText)
+                                    t.Commit()
+                                Catch ex As Exception
+                                    t.RollBack()
+                                    errorReport(ex)
+                                End Try
                                 revitElement.KeynoteNo = xx.KeynoteNo
                             End If
 
@@ -325,12 +346,14 @@ Public Class ExtEvent
         Catch ex As Exception
             ' Rolls back the write that was open when an error escaped the inner handlers.
             t.RollBack()
+            errorReport(ex)
         End Try
 
     End Sub
 
     ''' <summary>
-    ''' Reloads the keynote table of cDoc from its current source inside one transaction.
+    ''' Reloads the keynote table of cDoc from its current source inside one transaction, which is
+    ''' rolled back if the reload throws.
     ''' </summary>
     Private Sub reloadResource()
         Dim currentDoc = cDoc
@@ -338,8 +361,13 @@ Public Class ExtEvent
         Dim results As KeyBasedTreeEntriesLoadResults = New KeyBasedTreeEntriesLoadResults()
         Dim t As New Transaction(currentDoc, "Reload")
         t.Start()
-        myKeynoteTable.Reload(results)
-        t.Commit()
+        Try
+            myKeynoteTable.Reload(results)
+            t.Commit()
+        Catch ex As Exception
+            t.RollBack()
+            Throw
+        End Try
 
     End Sub
     ''' <summary>
@@ -368,7 +396,7 @@ Public Class ExtEvent
             resultsBINARY("DBKey") = DBKey
             rData.AddResource(mANameCheck + ".txt", KeynotesDatabase.CurrentVersion, resultsBINARY)
         Catch ex As Exception
-
+            errorReport(ex)
         End Try
         Try
             Dim mKResources = rData.GetResources()
@@ -434,7 +462,7 @@ Public Class ExtEvent
 
 
     Public Function GetName() As String Implements IExternalEventHandler.GetName
-        Return GetName
+        Return "ExtEvent"
     End Function
 
     Private Sub ProcessCollectors(ByVal collector As FilteredElementCollector, ByVal guidLst As List(Of String), ByVal test As Boolean)

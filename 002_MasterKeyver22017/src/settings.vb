@@ -13,7 +13,8 @@ Public Class settings
             frm.ShowDialog()
             Return Result.Succeeded
         Catch ex As Exception
-            Return Result.Cancelled
+            message = ex.Message
+            Return Result.Failed
         End Try
 
     End Function
