@@ -61,10 +61,11 @@ Public Class IDropEvent
                 Dim tmpsPath As String = Path.GetDirectoryName(exePath)
                 ' Loading a family needs an open transaction. This uses SharedVars.formdoc, not
                 ' the dropped document.
-                Dim trans As New Transaction(SharedVars.formdoc, "Load Tag")
-                trans.Start()
-                SharedVars.formdoc.LoadFamily(tmpsPath & "\Dortedex_KN_Tag.RFA")
-                trans.Commit()
+                Using trans As New Transaction(SharedVars.formdoc, "Load Tag")
+                    trans.Start()
+                    SharedVars.formdoc.LoadFamily(tmpsPath & "\Dortedex_KN_Tag.RFA")
+                    trans.Commit()
+                End Using
                 MsgBox("Family Loaded into Project")
                 Exit Sub
             End If
@@ -163,9 +164,9 @@ Public Class IDropEvent
         'We will close the properties.
         If timer2 Is Nothing Then
             timer2 = New System.Windows.Forms.Timer
+            AddHandler timer2.Tick, AddressOf Timer2_Tick
         End If
         timer2.Interval = timer_interval 'so it will gradually find the form to close and close it
-        AddHandler timer2.Tick, AddressOf Timer2_Tick
         timer2.Start()
     End Sub
 
