@@ -124,7 +124,7 @@ Public Class IDropEvent
         ' Titles longer than 256 characters are cut off, but only the start of the title is
         ' tested.
         Dim sb As New System.Text.StringBuilder(256)
-        Dim res = User32.GetWindowText(hwnd, sb, sb.Capacity)
+        User32.GetWindowText(hwnd, sb, sb.Capacity)
         Dim windowTitle As String = sb.ToString()
         If windowTitle.Length = 0 Then
             Return True

@@ -35,7 +35,6 @@ Public Class frm_UpgradeFromVer1Warning
         exportFile.Title = "Select Path and name to Export Keynote File."
         Dim fRes As Boolean = exportFile.ShowDialog
         Dim flpath As String = Nothing 'path of the selected file 
-        Dim filename As String = Nothing 'file name of the selected file
         If fRes Then 'if the user decided to select a file from the window rather than canceling it
             flpath = exportFile.FileName 'we set the value to the selected path
             ' Lower-casing first means ".TXT" is also accepted and not given a second extension.

@@ -7,7 +7,7 @@ Public Class frm_knFileOutOfDate2
     ''' Runs on FormClosing. Sets NotificationTime, and until that time Load hides this pop-up. If
     ''' no item is selected, the value stays unchanged.
     ''' </summary>
-    Private Sub frm_knFileOutOfDate_FormClosed(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
+    Private Sub frm_knFileOutOfDate2_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
 
         If ComboBox1.SelectedIndex = 0 Then
             SharedVars.NotificationTime = Now

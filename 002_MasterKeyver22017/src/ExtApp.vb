@@ -67,8 +67,7 @@ Public Class ExtApp
     End Sub
 
     Public Function OnStartup(ByVal uiApp As Autodesk.Revit.UI.UIControlledApplication) As Autodesk.Revit.UI.Result Implements Autodesk.Revit.UI.IExternalApplication.OnStartup
-        Dim g1 As Guid = Guid.NewGuid
-        SharedVars.RevitInstanceGUID = g1.ToString
+        SharedVars.RevitInstanceGUID = Guid.NewGuid.ToString
         SharedVars.revitVer = uiApp.ControlledApplication.VersionNumber
         SharedCode.Logger("Start loading MasterKey")
         'make sure we are connected to the internet!!!
@@ -263,7 +262,6 @@ Public Class ExtApp
 
     Public Function Application_DocumentOpened(ByVal sender As Object, ByVal args As Events.DocumentOpenedEventArgs)
         Try
-            Dim rvtApplication = TryCast(sender, Autodesk.Revit.ApplicationServices.Application)
             Try
                 Dim extServiceMgr As ExternalService.ExternalService = ExternalService.ExternalServiceRegistry.GetService(ExternalService.ExternalServices.BuiltInExternalServices.ExternalResourceService)
                 If extServiceMgr Is Nothing Then
@@ -344,10 +342,8 @@ Public Class ExtApp
     End Sub
 
     Private Function BmpImageSource(ByVal embeddedPath As String) As System.Windows.Media.ImageSource
-        Dim stream As [Stream] = Me.[GetType]().Assembly.GetManifestResourceStream(embeddedPath)
-        Dim decoder As New PngBitmapDecoder(stream, BitmapCreateOptions.PreservePixelFormat, BitmapCacheOption.[Default])
+        Dim stream As Stream = Me.GetType().Assembly.GetManifestResourceStream(embeddedPath)
+        Dim decoder As New PngBitmapDecoder(stream, BitmapCreateOptions.PreservePixelFormat, BitmapCacheOption.Default)
         Return decoder.Frames(0)
     End Function
 End Class
-
-'namespace

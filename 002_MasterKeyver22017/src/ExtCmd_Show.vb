@@ -1,6 +1,6 @@
 <Autodesk.Revit.Attributes.Regeneration(Autodesk.Revit.Attributes.RegenerationOption.Manual)> _
 <Autodesk.Revit.Attributes.Transaction(Autodesk.Revit.Attributes.TransactionMode.Manual)> _
-<Autodesk.Revit.Attributes.Journaling(Autodesk.Revit.Attributes.JournalingMode.[NoCommandData])> _
+<Autodesk.Revit.Attributes.Journaling(Autodesk.Revit.Attributes.JournalingMode.NoCommandData)> _
 Public Class ExtCmd_Show
     Implements Autodesk.Revit.UI.IExternalCommand
     ''' <summary>

@@ -140,9 +140,7 @@ Public Class ExtEvent
         ' short.
         Dim sb As New System.Text.StringBuilder(256)
 
-        Dim intLength As Integer
-
-        intLength = User32.GetWindowText(hwnd, sb, sb.Capacity)
+        User32.GetWindowText(hwnd, sb, sb.Capacity)
         Dim titlebarText = sb.ToString()
         If titlebarText.Length = 0 Then
             Return True
@@ -376,8 +374,6 @@ Public Class ExtEvent
     ''' The transaction is committed even if loading fails.
     ''' </summary>
     Private Sub changeResource2(ByVal doc As Document)
-        Dim myKeynoteTable As KeynoteTable = KeynoteTable.GetKeynoteTable(doc)
-        Dim results As KeyBasedTreeEntriesLoadResults = New KeyBasedTreeEntriesLoadResults()
         Dim t As New Transaction(doc, "Reload")
         t.Start()
         ' Identifies the external resource server to browse; changing it points the lookup at
@@ -389,10 +385,8 @@ Public Class ExtEvent
 
         Dim resultsBINARY As New Dictionary(Of String, String)
         Try
-            Dim spLstRead = SharedCode.readPGUIDData(mANameCheck)
-            ' The integer 1 is converted implicitly to the string "1" and sent with the resource
-            ' as its DBKey.
-            Dim DBKey As String = 1
+            SharedCode.readPGUIDData(mANameCheck)
+            Dim DBKey As String = "1"
             resultsBINARY("DBKey") = DBKey
             rData.AddResource(mANameCheck + ".txt", KeynotesDatabase.CurrentVersion, resultsBINARY)
         Catch ex As Exception
@@ -466,10 +460,5 @@ Public Class ExtEvent
     End Function
 
     Private Sub ProcessCollectors(ByVal collector As FilteredElementCollector, ByVal guidLst As List(Of String), ByVal test As Boolean)
-        Dim cc As Integer = 0
-        Dim revitElementInfoLst As List(Of String)
-        Dim cn As Integer = 0
-        Dim cd As Integer = 0
-        revitElementInfoLst = New List(Of String)
     End Sub
 End Class

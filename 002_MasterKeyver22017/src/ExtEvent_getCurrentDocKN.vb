@@ -14,4 +14,3 @@ Public Class ExtEvent_getCurrentDocKN
 
     End Function
 End Class
-'namespace
